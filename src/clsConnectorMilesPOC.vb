@@ -104,14 +104,13 @@ Public Class clsConnectorMilesPOC
     ''' Prefixes the root element's name to the path, so a root named Request and
     ''' "/Data/FirstName" give "Request/Data/FirstName", evaluated from the document node. The
     ''' root must be the first child, because a leading declaration or comment would change the
-    ''' prefix. A node that is not found leaves element as Nothing, and reading InnerXml then
-    ''' throws. InnerXml returns child markup and escaped entities as written, such as &amp;amp;
-    ''' for an ampersand.
+    ''' prefix. A node that is not found leaves element as Nothing, and reading InnerText then
+    ''' throws. InnerText returns the unescaped value, such as &amp; for &amp;amp;.
     ''' </summary>
     Private Function GetSingleNodeTextbyNodePath(ByVal xmlDocfromIntegra As XmlDocument, ByVal strNodePath As String) As String
         strNodePath = xmlDocfromIntegra.FirstChild.LocalName & strNodePath
         Dim element As XmlNode = xmlDocfromIntegra.SelectSingleNode(strNodePath)
-        Return element.InnerXml
+        Return element.InnerText
     End Function
 
     ''' <summary>

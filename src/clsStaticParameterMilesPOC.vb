@@ -39,7 +39,7 @@ Public Class clsStaticParameterMilesPOC
     End Property
     Public Shared ReadOnly Property SecureKey() As String
         Get
-            Return GetConfigValue("T24ServiceURL")
+            Return GetConfigValue("SecureKey")
         End Get
     End Property
     ''' <summary>

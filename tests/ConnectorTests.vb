@@ -16,7 +16,7 @@ Public Class ConnectorTests
     <Theory>
     <InlineData("AccountBalance", "<AccountNo>1001</AccountNo>", "1001", "")>
     <InlineData("CheckNameIndividual", "<FirstName>Ann</FirstName><LastName>Lee</LastName>", "Ann", "Lee")>
-    <InlineData("CheckNameCorporate", "<FirstName>Acme</FirstName>", "Acme", "")>
+    <InlineData("CheckNameCorporate", "<FirstName>Smith &amp; Sons</FirstName>", "Smith & Sons", "")>
     Public Sub Production_sends_the_request_fields_and_saves_the_answer(interfaceName As String, data As String, value1 As String, value2 As String)
         Dim response As XmlDocument = Send(interfaceName, data, 1)
 
@@ -25,7 +25,7 @@ Public Class ConnectorTests
         Assert.Equal(value2, response.SelectSingleNode("clsServiceResponse/Value2").InnerText)
         Dim saved As String = Execute("SELECT XmlText FROM RequestResponseXML WHERE RequestID = 1 AND XmlType = 3")
         Assert.StartsWith("<?xml version=""1.0"" encoding=""utf-8""?>", saved)
-        Assert.Contains("<Value1>" & value1 & "</Value1>", saved)
+        Assert.Contains(response.SelectSingleNode("clsServiceResponse/Value1").OuterXml, saved)
     End Sub
 
     <Fact>
@@ -48,7 +48,9 @@ Public Class ConnectorTests
     End Sub
 
     <Fact>
-    Public Sub GetConfigValue_cuts_the_value_to_the_length_given()
+    Public Sub Settings_are_read_under_their_own_keys()
+        SetSettings("SecureKey", "KEY1")
+        Assert.Equal("KEY1", clsStaticParameterMilesPOC.SecureKey)
         Assert.Equal("ABC", clsStaticParameterMilesPOC.GetConfigValue("channelName", 3))
         Assert.Equal("ABCDEFG", clsStaticParameterMilesPOC.GetConfigValue("channelName", -1))
     End Sub
