@@ -80,15 +80,15 @@ Public Class clsConnectorMilesPOC
         End Try
     End Function
     ''' <summary>
-    ''' XmlName is used only by the stub branch, while iInterface_Name is passed through to
+    ''' XmlName is used only by the stub branch, while strInterface_Name is passed through to
     ''' choose the live call.
     ''' </summary>
-    Private Function T24Response(ByVal xmlDocNBORequest As XmlDocument, ByVal xmlComeFromIntegra As XmlDocument, ByVal iRequest_Id As Integer, ByVal XmlName As String, ByVal iInterface_Name As String) As XmlDocument
+    Private Function T24Response(ByVal xmlDocNBORequest As XmlDocument, ByVal xmlComeFromIntegra As XmlDocument, ByVal iRequest_Id As Integer, ByVal XmlName As String, ByVal strInterface_Name As String) As XmlDocument
         Dim xmlDocT24Response As New XmlDocument
         clsWriteErrorLog.WriteLogFilethrd("Error - RequesXmlTransformation: ", "TEST", Err.Number, " Step 12 ", "", "", "")
         If clsStaticParameter.DeploymentMode = DeploymentMode.Production Then
-            clsWriteErrorLog.WriteLogFilethrd("Error - RequesXmlTransformation: ", "TEST", iInterface_Name, " Production ", "", "", "")
-            xmlDocT24Response = T24SendReceive(xmlDocNBORequest, iRequest_Id, iInterface_Name)
+            clsWriteErrorLog.WriteLogFilethrd("Error - RequesXmlTransformation: ", "TEST", strInterface_Name, " Production ", "", "", "")
+            xmlDocT24Response = T24SendReceive(xmlDocNBORequest, iRequest_Id, strInterface_Name)
         ElseIf clsStaticParameter.DeploymentMode = DeploymentMode.Testing Then
         ElseIf clsStaticParameter.DeploymentMode = DeploymentMode.Stub Then
             Dim obj As New clsDBUpdate
@@ -117,22 +117,22 @@ Public Class clsConnectorMilesPOC
     ''' Only T24ConnectorException is caught here, logged and rethrown; other failures go up to
     ''' the handler in GetT24Response.
     ''' </summary>
-    Private Function T24SendReceive(ByVal xmlDocT24Request As XmlDocument, ByVal iRequest_ID As Integer, ByVal iInterface_Name As String) As XmlDocument
+    Private Function T24SendReceive(ByVal xmlDocT24Request As XmlDocument, ByVal iRequest_ID As Integer, ByVal strInterface_Name As String) As XmlDocument
         Dim xmlDocT24Response As New XmlDocument
         Dim sT24ServiceObj As New clsSelveVioServiceConnector(clsStaticParameterMilesPOC.ServiceURLT24)
         Dim obj As New clsDBUpdate
         Try
-            clsWriteErrorLog.WriteLogFilethrd("Error - RequesXmlTransformation: ", "TEST", iInterface_Name, " T24Response ", "", "", "")
+            clsWriteErrorLog.WriteLogFilethrd("Error - RequesXmlTransformation: ", "TEST", strInterface_Name, " T24Response ", "", "", "")
             Dim strXML As String = ""
             'Following are only for implementation test purpose
-            If iInterface_Name = "CheckNameIndividual" Then
+            If strInterface_Name = "CheckNameIndividual" Then
                 Dim strFirstName As String = GetSingleNodeTextbyNodePath(xmlDocT24Request, ("/Data/FirstName"))
                 Dim strLastName As String = GetSingleNodeTextbyNodePath(xmlDocT24Request, ("/Data/LastName"))
-                strXML = ObjectToXML(sT24ServiceObj.SendAndReceive(iInterface_Name, strFirstName, strLastName))
-            ElseIf iInterface_Name = "CheckNameCorporate" Then
+                strXML = ObjectToXML(sT24ServiceObj.SendAndReceive(strInterface_Name, strFirstName, strLastName))
+            ElseIf strInterface_Name = "CheckNameCorporate" Then
                 Dim strFirstName As String = GetSingleNodeTextbyNodePath(xmlDocT24Request, ("/Data/FirstName"))
-                strXML = ObjectToXML(sT24ServiceObj.SendAndReceive(iInterface_Name, strFirstName, ""))
-            ElseIf iInterface_Name = "AccountBalance" Then
+                strXML = ObjectToXML(sT24ServiceObj.SendAndReceive(strInterface_Name, strFirstName, ""))
+            ElseIf strInterface_Name = "AccountBalance" Then
 
                 clsWriteErrorLog.WriteLogFilethrd("Error - RequesXmlTransformation: ", "TEST", Err.Number, " Step 13 ", "", "", "")
                 ' The AccountNo value goes as the first argument and an empty string as the
