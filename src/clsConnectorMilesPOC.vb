@@ -69,11 +69,9 @@ Public Class clsConnectorMilesPOC
     ''' </summary>
     Public Function GetT24Response(ByVal xmlDocT24Request As XmlDocument, ByVal xmlComeFromIntegra As XmlDocument, ByVal iInterface_Mode As Integer, ByVal iRequest_Id As Integer, Optional ByVal strInterface_Name As String = "") As XmlDocument
         Try
-            Dim xmlDocT24Response As New XmlDocument
             Dim obj As New clsDBUpdate
             clsWriteErrorLog.WriteLogFilethrd("Error - RequesXmlTransformation: ", "TEST", Err.Number, " Step 11 ", "", "", "")
-            xmlDocT24Response = T24Response(xmlDocT24Request, xmlComeFromIntegra, iRequest_Id, obj.getBankingResponseFileNameByRequestID(iRequest_Id), strInterface_Name)
-            Return xmlDocT24Response
+            Return T24Response(xmlDocT24Request, xmlComeFromIntegra, iRequest_Id, obj.getBankingResponseFileNameByRequestID(iRequest_Id), strInterface_Name)
         Catch ex As Exception
             clsWriteErrorLog.WriteLogFilethrd("Error - GetT24Response : ", ex.StackTrace, Err.Number, ex.Message & " Source : " & ex.Source, "", "", "")
             Throw ex
